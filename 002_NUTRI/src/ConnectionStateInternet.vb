@@ -1,0 +1,7 @@
+Module ConnectionStateInternet
+
+    Public Function ConnessioneInternet() As Boolean
+        Return My.Computer.Network.IsAvailable
+    End Function
+
+End Module
