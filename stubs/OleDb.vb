@@ -74,7 +74,7 @@ Namespace Global.System.Data.OleDb
             If Not IO.File.Exists(Percorso) Then Throw New OleDbException("Could not find file '" & Voce("Data Source") & "'.", OleDbException.E_FAIL)
             Try
                 Db = Apri(Percorso)
-            Catch ex As Exception When TypeOf ex Is IO.FileNotFoundException OrElse TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is TypeLoadException OrElse TypeOf ex Is EntryPointNotFoundException
+            Catch ex As Exception When TypeOf ex Is IO.FileNotFoundException OrElse TypeOf ex Is DllNotFoundException OrElse TypeOf ex Is TypeInitializationException OrElse TypeOf ex Is TypeLoadException OrElse TypeOf ex Is EntryPointNotFoundException
                 ' SQLite can't be loaded: the provider is missing, as on Windows without the engine.
                 Throw New InvalidOperationException("The '" & Voce("Provider") & "' provider is not registered on the local machine.", ex)
             Catch ex As DbException

@@ -27,7 +27,7 @@ Module mUpdate
                             If strResults > My.Application.Info.Version.ToString Then
                                 frmUpdate.Versione = strResults
                                 If frmUpdate.ShowDialog = Windows.Forms.DialogResult.OK Then
-                                    IO.File.Create(Application.StartupPath & "\" & Application.ProductName & ".Updater")
+                                    IO.File.Create(Application.StartupPath & "\" & Application.ProductName & ".updater")
                                     Application.DoEvents()
                                     Process.Start(Application.StartupPath & "\Update.exe")
                                     Application.DoEvents()
