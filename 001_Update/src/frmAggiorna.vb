@@ -67,20 +67,21 @@ Public Class frmAggiorna
 
     Private Sub Downloader_DownloadProgressChanged(sender As Object, e As System.Net.DownloadProgressChangedEventArgs) Handles Downloader.DownloadProgressChanged
         prgDati.Value = e.ProgressPercentage
+        lblDescrizione.Show()
         lblDescrizione.Text = "Download in corso ... " & e.ProgressPercentage & "%"
     End Sub
     Public Function Aggiornamento() As Boolean
         Try
 
-            If File.Exists(Application.StartupPath & "\" & My.Settings.NOMEPRG & "old.Exe") Then
-                File.Delete(Application.StartupPath & "\" & My.Settings.NOMEPRG & "old.Exe")
+            If File.Exists(Application.StartupPath & "\" & My.Settings.NOMEPRG & "old.exe") Then
+                File.Delete(Application.StartupPath & "\" & My.Settings.NOMEPRG & "old.exe")
             End If
             If File.Exists(Application.StartupPath & "\" & My.Settings.NOMEPRG & "old.pdb") Then
                 File.Delete(Application.StartupPath & "\" & My.Settings.NOMEPRG & "old.pdb")
             End If
 
 
-            If File.Exists(Application.StartupPath & "\" & My.Settings.NOMEPRG & ".Exe") Then My.Computer.FileSystem.RenameFile(Application.StartupPath & "\" & My.Settings.NOMEPRG & ".Exe", My.Settings.NOMEPRG & "old.exe")
+            If File.Exists(Application.StartupPath & "\" & My.Settings.NOMEPRG & ".exe") Then My.Computer.FileSystem.RenameFile(Application.StartupPath & "\" & My.Settings.NOMEPRG & ".exe", My.Settings.NOMEPRG & "old.exe")
             If File.Exists(Application.StartupPath & "\" & My.Settings.NOMEPRG & ".pdb") Then My.Computer.FileSystem.RenameFile(Application.StartupPath & "\" & My.Settings.NOMEPRG & ".pdb", My.Settings.NOMEPRG & "old.pdb")
 
             lblDescrizione.Show()
@@ -91,10 +92,10 @@ Public Class frmAggiorna
             If File.Exists(Application.StartupPath & "\" & My.Settings.NOMEDB) Then
                 Dim ArrNomeDbFatture() As String = Directory.GetFiles(Application.StartupPath & "\dati", "*.accdb")
                 For Each NomeDbFatture As String In ArrNomeDbFatture
-                    If Not NomeDbFatture.ToUpper = (Application.StartupPath & "\dati\" & My.Settings.NOMEDBUSER).ToUpper Then
+                    If Not Path.GetFileName(NomeDbFatture).ToUpper = My.Settings.NOMEDBUSER.ToUpper Then
                         Dim NomeDbSimb As String
                         If Not NomeDbFatture.Contains("§") Then
-                            NomeDbSimb = NomeDbFatture.Replace(Application.StartupPath & "\dati\", "§")
+                            NomeDbSimb = "§" & Path.GetFileName(NomeDbFatture)
                             If File.Exists(Application.StartupPath & "\dati\" & NomeDbSimb) Then
                                 File.Delete(Application.StartupPath & "\dati\" & NomeDbSimb)
                                 Application.DoEvents()
@@ -200,7 +201,7 @@ Public Class frmAggiorna
         If Not (fbdMain.ShowDialog() = DialogResult.OK) Then
             Exit Sub
         End If
-        Dim strOrigine As String = Application.StartupPath & "\Dati"
+        Dim strOrigine As String = Application.StartupPath & "\dati"
         If strOrigine.Length = 0 Then
             System.Windows.Forms.MessageBox.Show("Prego specificare la cartella")
             Exit Sub
