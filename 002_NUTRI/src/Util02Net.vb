@@ -811,7 +811,7 @@ Module Util02Net
                         Case 2
                             Str = Str & "DUECENTO"
                         Case 3
-                            Str = Str & "DUEMILLE"
+                            Str = Str & "DUEMILA"
                         Case 4
                             Str = Str & "VENTIMILA"
                         Case 5
@@ -826,7 +826,7 @@ Module Util02Net
                         Case 2
                             Str = Str & "TRECENTO"
                         Case 3
-                            Str = Str & "TREMILLE"
+                            Str = Str & "TREMILA"
                         Case 4
                             Str = Str & "TRENTAMILA"
                         Case 5
