@@ -45,7 +45,7 @@ Public Class frmAggiorna
         Dim pathsave As String = Application.StartupPath & My.Settings.PATHSAVE
         Try
             If File.Exists(pathsave) Then File.Delete(pathsave)
-            If ConnectionStateInternet.ConnessioneInternet() Then Downloader.DownloadFileAsync(New Uri(My.Settings.PATHDOWNLOAD), pathsave) Else : MsgBox("Non è presente una connessione internet!", MsgBoxStyle.Information, "Operazione annullata!") : End
+            If ConnectionStateInternet.ConnessioneInternet() Then Downloader.DownloadFileAsync(New Uri(My.Settings.PATHDOWNLOAD), pathsave) Else MsgBox("Non è presente una connessione internet!", MsgBoxStyle.Information, "Operazione annullata!") : End
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, "Attenzione!")
         End Try
