@@ -29,7 +29,7 @@ Module mUpdate
                                 If frmUpdate.ShowDialog = Windows.Forms.DialogResult.OK Then
                                     IO.File.Create(Application.StartupPath & "\" & Application.ProductName & ".updater")
                                     Application.DoEvents()
-                                    Process.Start(Application.StartupPath & "\Update.exe")
+                                    Process.Start(IO.Path.Combine(Application.StartupPath, "Update.exe"))
                                     Application.DoEvents()
                                     End
                                 End If
