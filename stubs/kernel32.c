@@ -1,7 +1,7 @@
 /*
  * STAND-IN for kernel32.dll's GetVolumeInformation and GetDriveType, which Win32Wrapper calls. Mono resolves
- * kernel32.dll inside its own process, so this library, loaded with LD_PRELOAD, gives the two entry points,
- * answered from this machine's file systems: statvfs/statfs and the mount table. The build makes it with gcc
+ * kernel32.dll inside its own process, so this library, loaded with LD_PRELOAD, gives the two entry points
+ * under their ANSI names, GetVolumeInformationA and GetDriveTypeA, as kernel32 exports them, answered from this machine's file systems: statvfs/statfs and the mount table. The build makes it with gcc
  * into bin/libkernel32.so.
  */
 #include <limits.h>
@@ -69,7 +69,7 @@ static void etichetta(const char *dispositivo, char *nome, size_t ln)
     closedir(d);
 }
 
-int GetVolumeInformation(const char *lpRootPathName, char *lpVolumeNameBuffer, int nVolumeNameSize,
+int GetVolumeInformationA(const char *lpRootPathName, char *lpVolumeNameBuffer, int nVolumeNameSize,
                          unsigned int *lpVolumeSerialNumber, unsigned int *lpMaximumComponentLength,
                          unsigned int *lpFileSystemFlags, char *lpFileSystemNameBuffer, int nFileSystemNameSize)
 {
@@ -116,7 +116,7 @@ static int rimovibile(const char *dispositivo)
     return 0;
 }
 
-unsigned int GetDriveType(const char *lpRootPathName)
+unsigned int GetDriveTypeA(const char *lpRootPathName)
 {
     struct statvfs sv;
     char dispositivo[PATH_MAX], tipo[256];

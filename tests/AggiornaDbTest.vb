@@ -24,6 +24,21 @@ Public Class AggiornaDbTest
     End Sub
 
     <Fact>
+    Public Sub ATableMissingInTheDestinationIsToldAndTheOthersAreCarried()
+        Dim Cartella As String = NuovaCartella()
+        Dim Origine As String = NuovoDb(Path.Combine(Cartella, "§NUTRI.accdb"), "CREATE TABLE ALTRA (X INTEGER)", "INSERT INTO ALTRA VALUES (5)",
+            "INSERT INTO RICETTA VALUES (1, 'Frollini', 40)")
+        Dim Destinazione As String = NuovoDb(Path.Combine(Cartella, "NUTRI.accdb"))
+        Dim Risultato As Boolean = False
+
+        Dim Titoli = ConFinestre(Sub() Risultato = New Update.frmAggiorna().aggiornaDB(Origine, Destinazione), Sub(f) Premi(f, DialogResult.OK))
+
+        Assert.True(Risultato)
+        Assert.Equal("Istruzione DB", Titoli.Last)
+        Assert.Equal("1|Frollini|40", Leggi(Destinazione, "SELECT * FROM RICETTA"))
+    End Sub
+
+    <Fact>
     Public Sub DestinationThatCannotBeOpenedGivesFalseWithItsMessage()
         Dim Cartella As String = NuovaCartella()
         Dim Origine As String = NuovoDb(Path.Combine(Cartella, "§NUTRI.accdb"))

@@ -50,6 +50,47 @@ Public Class AggiornamentoTest
     End Sub
 
     <Fact>
+    Public Sub AFailedDownloadInstallsNothing()
+        Pulisci()
+        Dim Programma As Byte() = File.ReadAllBytes(Path.Combine(Cartella, "NUTRI.exe"))
+        Dim Completato = GetType(Update.frmAggiorna).GetMethod("Downloader_DownloadFileCompleted", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim Errore As New ComponentModel.AsyncCompletedEventArgs(New Net.WebException("Impossibile connettersi al server remoto"), False, Nothing)
+        Using f As New Update.frmAggiorna
+            ' a window of the install that follows the failure fails the test here, before the End that ends it
+            Dim Titoli = ConFinestre(Sub() Completato.Invoke(f, {f, Errore}),
+                                     Sub(w)
+                                         Assert.False(File.Exists(Path.Combine(Cartella, "NUTRIold.exe")))
+                                         Premi(w, DialogResult.OK)
+                                     End Sub)
+            Assert.Equal({"Attenzione!"}, Titoli)
+        End Using
+        Assert.Equal(Programma, File.ReadAllBytes(Path.Combine(Cartella, "NUTRI.exe")))
+    End Sub
+
+    <Fact>
+    Public Sub ACorruptPackageGivesTheProgramBack()
+        Pulisci()
+        Dim Programma As Byte() = File.ReadAllBytes(Path.Combine(Cartella, "NUTRI.exe"))
+        Dim Pacco As String = NuovaCartella()
+        ' the package holds another NUTRI.exe than the one installed
+        File.WriteAllBytes(Path.Combine(Pacco, "NUTRI.exe"), Programma.Reverse.ToArray)
+        Directory.CreateDirectory(Path.Combine(Cartella, "update"))
+        Dim Zip As String = Path.Combine(Cartella, "update", "NUTRI.zip")
+        File.Delete(Zip)
+        Dim Zipper As New FastZip()
+        Zipper.CreateZip(Zip, Pacco, False, "")
+        ' the package cut short: no central directory
+        File.WriteAllBytes(Zip, File.ReadAllBytes(Zip).Take(CInt(New FileInfo(Zip).Length \ 2)).ToArray)
+        Dim Risultato As Boolean = True
+
+        Dim Titoli = ConFinestre(Sub() Risultato = New Update.frmAggiorna().Aggiornamento(), Sub(f) Premi(f, DialogResult.OK))
+
+        Assert.False(Risultato)
+        Assert.Equal({"Attenzione!"}, Titoli)
+        Assert.Equal(Programma, File.ReadAllBytes(Path.Combine(Cartella, "NUTRI.exe")))
+    End Sub
+
+    <Fact>
     Public Sub BackupZipsTheDataFolder()
         Dim Destinazione As String = NuovaCartella()
         Using f As New Update.frmAggiorna

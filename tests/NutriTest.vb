@@ -70,6 +70,12 @@ Public Class NutriTest
         Assert.False(NUTRI.mNutri.PutRec("UPDATE RICETTA SET PESOPORZIONE = 50 WHERE IDKEY = 9", cn))
         Assert.Equal("50", NUTRI.mNutri.GetValue("RICETTA", "PESOPORZIONE", "WHERE IDKEY = 1", cn))
         Assert.Equal("", NUTRI.mNutri.GetValue("RICETTA", "PESOPORZIONE", "WHERE IDKEY = 9", cn))
+        ' a field that isn't there: its message, nothing, and the connection closed again as it was
+        cn.Close()
+        Dim Valore As String = "x"
+        Assert.Equal({"Errore!"}, ConFinestre(Sub() Valore = NUTRI.mNutri.GetValue("RICETTA", "PESO", "", cn), Sub(f) Premi(f, DialogResult.OK)))
+        Assert.Equal("", Valore)
+        Assert.Equal(ConnectionState.Closed, cn.State)
         Assert.True(NUTRI.Util02Net.ExistRec("SELECT * FROM RICETTA WHERE IDKEY = 2", cn))
 
         Using Combo As New ComboBox, f As New Form
@@ -120,6 +126,7 @@ Public Class NutriTest
     <Fact>
     Public Sub UpdateCheckShowsANewerVersion()
         Dim Porta As Integer = New Random().Next(20000, 30000)
+        Dim Offerta As String = "9.0.0.0"
         Dim Server As New HttpListener
         Server.Prefixes.Add("http://localhost:" & Porta & "/")
         Server.Start()
@@ -127,7 +134,7 @@ Public Class NutriTest
                                     Try
                                         Do
                                             Dim c = Server.GetContext()
-                                            Dim Testo As Byte() = Text.Encoding.ASCII.GetBytes(If(c.Request.Url.AbsolutePath = "/Versione.txt", "9.0.0.0", "11111" & vbCrLf))
+                                            Dim Testo As Byte() = Text.Encoding.ASCII.GetBytes(If(c.Request.Url.AbsolutePath = "/Versione.txt", Offerta, "11111" & vbCrLf))
                                             c.Response.OutputStream.Write(Testo, 0, Testo.Length)
                                             c.Response.Close()
                                         Loop
@@ -144,6 +151,10 @@ Public Class NutriTest
                                      End Sub)
             Assert.Equal({"Aggiornamento disponibile"}, Titoli)
             Assert.Contains("9.0.0.0", Versione)
+
+            ' the version installed, 1.0.0.0, in a file that ends with its line: no update
+            Offerta = "1.0.0.0" & vbCrLf
+            Assert.Empty(ConFinestre(Sub() NUTRI.mUpdate.GetUpdate("http://localhost:" & Porta), Sub(f) Premi(f, DialogResult.Cancel)))
 
             ' a serial in BlackList.txt gets no update
             NUTRI.mNutri.Seriale = "11111"
@@ -164,12 +175,13 @@ Public Class NutriTest
             f.rdb2.Checked = True
             f.Button1.PerformClick()
             Dim Due = CType(f.pctTabella.Image, Bitmap)
+            ' the value of kJ ends at x 610 on line 105, its % RI at x 910
+            Assert.True(Scritto(Due, 560, 610, 105))
+            Assert.False(Scritto(Due, 860, 910, 105))
             f.rdb3.Checked = True
             f.Button1.PerformClick()
             Dim Tre = CType(f.pctTabella.Image, Bitmap)
-            ' the value of kJ ends at x 610 on line 105, its % RI at x 910
-            Assert.True(Scritto(Due, 560, 610, 105) AndAlso Scritto(Tre, 560, 610, 105))
-            Assert.False(Scritto(Due, 860, 910, 105))
+            Assert.True(Scritto(Tre, 560, 610, 105))
             Assert.True(Scritto(Tre, 860, 910, 105))
             Assert.True(Scritto(Tre, 860, 910, 720))
             f.Close()

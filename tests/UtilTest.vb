@@ -40,10 +40,11 @@ Public Class UtilTest
         Assert.True(s.Compare(a, b) < 0)
         s.Order = SortOrder.None
         Assert.Equal(0, s.Compare(a, b))
-        ' a date against a text that isn't one: equal
+        ' a date against a text that isn't one: compared as text, either way round
         s.Order = SortOrder.Ascending
         s.SortColumn = 2
-        Assert.Equal(0, s.Compare(a, Riga("a", "9", "mai")))
+        Assert.True(s.Compare(a, Riga("a", "9", "mai")) < 0)
+        Assert.True(s.Compare(Riga("a", "9", "mai"), a) > 0)
     End Sub
 
     <Fact>
@@ -75,6 +76,27 @@ Public Class UtilTest
         Assert.True(Directory.GetFiles(Cartella, "*.pdf").Length > Prima)
     End Sub
 
+    <Fact>
+    Public Sub ListViewPrintOfAWideListWithNoGroupTurnsEveryPage()
+        ' groups shown, as a ListView has them by default, but none given; columns wider than a portrait page
+        Dim Lista As New ListView With {.View = View.Details}
+        Lista.Columns.Add("Codice", 300)
+        Lista.Columns.Add("Descrizione", 600)
+        For i As Integer = 1 To 80
+            Lista.Items.Add(Riga(i.ToString, "Articolo " & i))
+        Next
+        Dim Stampa As New NUTRI.ListViewPrint(Lista) With {.Title = "Elenco articoli"}
+        Stampa.PrintController = New PreviewPrintController
+        Dim Orizzontali As New List(Of Boolean)
+        AddHandler Stampa.PrintPage, Sub(o, e) Orizzontali.Add(e.PageSettings.Landscape)
+
+        Assert.Empty(ConFinestre(Sub() Stampa.Print(), Sub(f) Premi(f, DialogResult.OK)))
+
+        Assert.Equal(80, Stampa.CurrentRow)
+        Assert.True(Orizzontali.Count >= 2)
+        Assert.DoesNotContain(False, Orizzontali)
+    End Sub
+
     Private Function DbLista() As String
         Dim Db As String = NuovoDb(Path.Combine(NuovaCartella(), "NUTRI.accdb"),
             "INSERT INTO RICETTA VALUES (1, 'Frollini', 40)", "INSERT INTO RICETTA VALUES (2, 'Crostata', NULL)", "INSERT INTO RICETTA VALUES (3, 'Biscotti', 20)",
@@ -96,6 +118,9 @@ Public Class UtilTest
             Lista.Items(0).Name = "3"
             NUTRI.Util02Net.CaricaListaAdd(Lista, NUTRI.mNutri.recordset("SELECT IDKEY, DESCRIZIONE FROM RICETTA WHERE IDKEY > 1 ORDER BY IDKEY"), -1, True)
             Assert.Equal({"Frollini", "Crostata", "Biscotti", "2"}, Lista.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            ' and so is a row that an earlier call added
+            NUTRI.Util02Net.CaricaListaAdd(Lista, NUTRI.mNutri.recordset("SELECT IDKEY, DESCRIZIONE FROM RICETTA WHERE IDKEY = 2"), -1, True)
+            Assert.Equal(4, Lista.Items.Count)
             NUTRI.Util02Net.CaricaListaAdd(Lista, NUTRI.mNutri.recordset("SELECT IDKEY, DESCRIZIONE FROM RICETTA WHERE IDKEY = 3"), -1)
             Assert.Equal("3", Lista.Items(4).Text)
             Assert.Equal("Biscotti", Lista.Items(4).SubItems(1).Text)
@@ -107,6 +132,21 @@ Public Class UtilTest
             Assert.Equal({"Campo A", "Campo B"}, Lista.Groups.Cast(Of ListViewGroup).Select(Function(g) g.Header))
             Assert.Equal({"Teglia", "Stampo"}, Lista.Groups("A").Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
             Assert.Equal(1, Lista.Items(0).SubItems.Count)
+        End Using
+
+        ' not Dinamico: the columns that the list has stay, and the rows fill them
+        Using Lista As New ListView With {.View = View.Details}
+            Lista.Columns.Add("Codice")
+            Lista.Columns.Add("Nome")
+            NUTRI.Util02Net.CaricaLista(Lista, NUTRI.mNutri.recordset("SELECT IDKEY, DESCRIZIONE FROM RICETTA ORDER BY IDKEY"), False, "DESCRIZIONE", -1)
+            Assert.Equal({"1", "Frollini"}, {Lista.Items(0).Text, Lista.Items(0).SubItems(1).Text})
+            Assert.Equal("Frollini", Lista.Items(0).ToolTipText)
+            NUTRI.Util02Net.CaricaListaTag(Lista, NUTRI.mNutri.recordset("SELECT IDKEY, DESCRIZIONE FROM RICETTA ORDER BY IDKEY"), False, -1)
+            Assert.Equal({"Frollini", "1"}, {Lista.Items(0).Text, Lista.Items(0).Tag.ToString})
+            NUTRI.Util02Net.CaricaLista(Lista, NUTRI.mNutri.recordset("SELECT VALORI, CAMPO FROM PARAMETRI ORDER BY VALORI"), False, -1, "CAMPO")
+            Assert.Equal({"Forno", "Stampo", "Teglia"}, Lista.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+            Assert.Equal("B", Lista.Items(0).Group.Name)
+            Assert.Equal({"Codice", "Nome"}, Lista.Columns.Cast(Of ColumnHeader).Select(Function(c) c.Text))
         End Using
     End Sub
 
@@ -156,6 +196,10 @@ Public Class UtilTest
         NUTRI.Util02Net.FormattaImpOnList(1, Lista)
         Assert.Equal({"1.234,50", "0,00", "10,00"}, Lista.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text))
         Assert.Equal(HorizontalAlignment.Right, Lista.Columns(1).TextAlign)
+        ' back to the form kept in the database, the last column included
+        NUTRI.Util02Net.ConveritiImpDBOnList(1, Lista)
+        Assert.Equal({"1234,5", "0", "10"}, Lista.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text))
+        Assert.Equal(HorizontalAlignment.Left, Lista.Columns(1).TextAlign)
     End Sub
 
     <Fact>
@@ -166,6 +210,7 @@ Public Class UtilTest
         Assert.Equal("DUEMILATRECENTOQUARANTACINQUE/67", NUTRI.Util02Net.ImpToLet(2345.67))
         Assert.Equal("TREMILA/00", NUTRI.Util02Net.ImpToLet(3000))
         Assert.Equal("MILLE/25", NUTRI.Util02Net.ImpToLet(1000.25))
+        Assert.Equal("/05", NUTRI.Util02Net.ImpToLet(0.05))
     End Sub
 
     <Fact>

@@ -100,7 +100,7 @@ Public Class TreoSettings
                 End Select
 
             Catch ex As Exception
-                MsgBox(ex.Message, MsgBoxStyle.Information, "GetInfoXml")
+                MsgBox(ex.Message, MsgBoxStyle.Information, "SetInfoXml")
                 Return ResponsIOXml.FileGetError
             Finally
                 dsDatiConI.Dispose()

@@ -53,6 +53,7 @@ Public Class frmAggiorna
 
     Private Sub Downloader_DownloadFileCompleted(sender As Object, e As System.ComponentModel.AsyncCompletedEventArgs) Handles Downloader.DownloadFileCompleted
         prgDati.Value = 0
+        If e.Error IsNot Nothing Then MsgBox(e.Error.Message, MsgBoxStyle.Information, "Attenzione!") : Exit Sub
         lblDescrizione.Text = "Aggiornamento Dati e Programma in corso..."
         If My.Settings.DATABASE Then
             If Aggiornamento() = False Then
@@ -87,7 +88,15 @@ Public Class frmAggiorna
             lblDescrizione.Show()
             lblDescrizione.Text = "Aggiornamento in corso... 10%" : prgDati.Value = 10
             Dim ficivur As New FastZip()
-            ficivur.ExtractZip(Application.StartupPath & My.Settings.PATHSAVE, Application.StartupPath, "")
+            Try
+                ficivur.ExtractZip(Application.StartupPath & My.Settings.PATHSAVE, Application.StartupPath, "")
+            Catch
+                ' the executables renamed above go back in place
+                For Each Estensione As String In {".exe", ".pdb"}
+                    If File.Exists(Application.StartupPath & "\" & My.Settings.NOMEPRG & "old" & Estensione) Then File.Copy(Application.StartupPath & "\" & My.Settings.NOMEPRG & "old" & Estensione, Application.StartupPath & "\" & My.Settings.NOMEPRG & Estensione, True)
+                Next
+                Throw
+            End Try
             lblDescrizione.Text = "Aggiornamento in corso... 20%" : prgDati.Value = 20
             If File.Exists(Application.StartupPath & "\" & My.Settings.NOMEDB) Then
                 Dim ArrNomeDbFatture() As String = Directory.GetFiles(Application.StartupPath & "\dati", "*.accdb")
@@ -139,7 +148,7 @@ Public Class frmAggiorna
             dr = cm.ExecuteReader
             ExistRec = dr.HasRows
             dr.Close()
-        Catch ex As SqlClient.SqlException
+        Catch ex As OleDb.OleDbException
             MsgBox(ex.Message)
         Finally
             cm.Dispose()
@@ -189,6 +198,8 @@ Public Class frmAggiorna
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information, "Attenzione!")
             Return False
+        Finally
+            cn.Close() : cnd.Close()
         End Try
     End Function
 
@@ -209,7 +220,7 @@ Public Class frmAggiorna
             System.Windows.Forms.MessageBox.Show(strOrigine, "Cartella non trovata")
             Exit Sub
         End If
-        Dim strDestinazione As String = fbdMain.SelectedPath & "\Dati" & Now.ToString("yyyyMMdd-hhmmss") & ".zip"
+        Dim strDestinazione As String = fbdMain.SelectedPath & "\Dati" & Now.ToString("yyyyMMdd-HHmmss") & ".zip"
         Application.DoEvents()
         Me.Cursor = Cursors.WaitCursor
 

@@ -42,22 +42,21 @@ Public Class ListViewItemComparer : Implements IComparer
         Return returnvalue
     End Function 'CompareOld
     Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
-        ' The reset is stored in the field, so once one item has too few subitems, this and every
-        ' later comparison by this instance use column 0.
-        If CType(x, ListViewItem).SubItems.Count <= col Then col = 0
+        ' An item with too few subitems makes this comparison use column 0.
+        Dim c As Integer = If(CType(x, ListViewItem).SubItems.Count <= col, 0, col)
         Dim returnvalue As Integer
 
         Try
             ' "T" compares as text, "N" as Decimal and "D" as DateTime. Any other code, including
             ' an unset Tipo, falls back to text.
             If _Tipo = "T" Then
-                returnvalue = [String].Compare(CType(x, ListViewItem).SubItems(col).Text, CType(y, ListViewItem).SubItems(col).Text)
+                returnvalue = [String].Compare(CType(x, ListViewItem).SubItems(c).Text, CType(y, ListViewItem).SubItems(c).Text)
             ElseIf _Tipo = "N" Then
-                returnvalue = Decimal.Compare(CDec(CType(x, ListViewItem).SubItems(col).Text), CDec(CType(y, ListViewItem).SubItems(col).Text))
+                returnvalue = Decimal.Compare(CDec(CType(x, ListViewItem).SubItems(c).Text), CDec(CType(y, ListViewItem).SubItems(c).Text))
             ElseIf _Tipo = "D" Then
-                returnvalue = DateTime.Compare(CDate(CType(x, ListViewItem).SubItems(col).Text), CDate(CType(y, ListViewItem).SubItems(col).Text))
+                returnvalue = DateTime.Compare(CDate(CType(x, ListViewItem).SubItems(c).Text), CDate(CType(y, ListViewItem).SubItems(c).Text))
             Else
-                returnvalue = [String].Compare(CType(x, ListViewItem).SubItems(col).Text, CType(y, ListViewItem).SubItems(col).Text)
+                returnvalue = [String].Compare(CType(x, ListViewItem).SubItems(c).Text, CType(y, ListViewItem).SubItems(c).Text)
 
             End If
         Catch
@@ -125,8 +124,8 @@ Public Class ListViewColumnSorter
         ' count as equal.
         Try
 
-            ' Numbers are compared only when both cells are numeric. If x is a date but y is not,
-            ' CDate throws and compareResult stays 0.
+            ' Numbers are compared only when both cells are numeric, dates only when both are
+            ' dates; otherwise the cells compare as text.
             If IsNumeric(listviewX.SubItems(ColumnToSort).Text) Then
 
                 ' Compare the two items
@@ -136,7 +135,7 @@ Public Class ListViewColumnSorter
                     compareResult = ObjectCompare.Compare(listviewX.SubItems(ColumnToSort).Text, listviewY.SubItems(ColumnToSort).Text)
                 End If
 
-            ElseIf IsDate(listviewX.SubItems(ColumnToSort).Text) Then
+            ElseIf IsDate(listviewX.SubItems(ColumnToSort).Text) AndAlso IsDate(listviewY.SubItems(ColumnToSort).Text) Then
                 ' Compare the two items as dates
                 compareResult = ObjectCompare.Compare(CDate(listviewX.SubItems(ColumnToSort).Text), CDate(listviewY.SubItems(ColumnToSort).Text))
 
@@ -252,6 +251,13 @@ Public Class ListViewPrint : Inherits PrintDocument
             _CurrentRow = 0
             _NPage = 1
             _LastGroup = ""
+            ' Columns wider than the printable width turn the whole run to landscape, before its
+            ' first page is laid out.
+            Dim X0 As Integer, wMax As Double = 0
+            For X0 = 0 To lvwPrint.Columns.Count - 1
+                wMax += lvwPrint.Columns(X0).Width
+            Next
+            If wMax > DefaultPageSettings.Bounds.Width - DefaultPageSettings.Margins.Left - DefaultPageSettings.Margins.Right Then DefaultPageSettings.Landscape = True
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Information)
         End Try
@@ -274,13 +280,6 @@ Public Class ListViewPrint : Inherits PrintDocument
             ' margin of 100 gives X1 = X2 = 50, and drawing starts halfway into the margin.
             X1 = e.MarginBounds.Left / 2 : Y1 = e.MarginBounds.Top / 2 : X2 = (e.MarginBounds.Right - e.MarginBounds.Width) / 2
             W0 = e.MarginBounds.Width
-            Dim X0 As Integer, wMax As Double = 0
-            For X0 = 0 To lvwPrint.Columns.Count - 1
-                wMax += lvwPrint.Columns(X0).Width
-            Next
-            ' Only DefaultPageSettings is changed here; the page being drawn keeps the bounds
-            ' already passed in e.
-            If wMax > W0 Then DefaultPageSettings.Landscape = True
             sngY = Y1
             If Intestazione <> "" Then
                 printFont = New Font("Arial", 7)
@@ -326,13 +325,12 @@ Public Class ListViewPrint : Inherits PrintDocument
             _NextCurrentRow = _CurrentRow
             Dim CurrentG As ListViewGroup
 
-            ' The body runs at least once and reads Items(_NextCurrentRow), so the list must hold
-            ' at least one item when a page starts.
-            Do While blnCompleted = False
+            ' An empty list prints the headings and the footer only.
+            Do While blnCompleted = False AndAlso _NextCurrentRow < lvwPrint.Items.Count
 
-                If lvwPrint.ShowGroups Then
-                    ' Groups are told apart by Name, not by Header. An item whose Group is Nothing
-                    ' throws here, and the catch below shows the message.
+                If lvwPrint.ShowGroups AndAlso lvwPrint.Items(_NextCurrentRow).Group IsNot Nothing Then
+                    ' Groups are told apart by Name, not by Header. An item with no group is printed
+                    ' with no heading of its own.
                     If CType(CType(lvwPrint.Items.Item(_NextCurrentRow), System.Windows.Forms.ListViewItem).Group, System.Windows.Forms.ListViewGroup).Name <> _LastGroup Then
                         ' A group heading takes three lines. If they do not fit, the page ends
                         ' before this row, and _LastGroup is left unchanged so the heading is

@@ -136,7 +136,7 @@ Public Class TreoSettings
 
 
             Catch ex As System.Exception
-                MsgBox(ex.Message, vbInformation, "GetInfoXml")
+                MsgBox(ex.Message, vbInformation, "SetInfoXml")
                 Return ResponsIOXml.FileGetError
             Finally
                 MyDB.Dispose()

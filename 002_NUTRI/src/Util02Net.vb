@@ -47,6 +47,7 @@ Module Util02Net
         Dim img As New System.Drawing.Bitmap(Img32.Width, Img32.Height, Imaging.PixelFormat.Format24bppRgb)
         Dim Mr As New Rectangle(0, 0, Img32.Width, Img32.Height)
 
+        img.Dispose()
         img = Img32.Clone(Mr, Imaging.PixelFormat.Format24bppRgb)
         img.Save(pathFileName, Imaging.ImageFormat.Bmp)
         img.Dispose()
@@ -116,7 +117,7 @@ Module Util02Net
         Cod = ""
         If lvw.CheckedItems.Count > 0 Then
             SqlStrCod = "'" & lvw.CheckedItems.Item(0).Text.Replace("'", "''") & "'"
-            For Cont = 0 To lvw.CheckedItems.Count - 1
+            For Cont = 1 To lvw.CheckedItems.Count - 1
                 SqlStrCod = SqlStrCod & ", '" & lvw.CheckedItems.Item(Cont).Text.Replace("'", "''") & "'"
             Next
         End If
@@ -166,7 +167,7 @@ Module Util02Net
         g = lvw.CreateGraphics() ' Need a graphic on which to measure
         Largh = 0
         lvw.BeginUpdate()
-        lvw.Clear()
+        lvw.Items.Clear()
         If Dinamico Then
             lvw.Columns.Clear()
             For i = 0 To rec.FieldCount - 1
@@ -210,7 +211,7 @@ Module Util02Net
         g = lvw.CreateGraphics() ' Need a graphic on which to measure
         Largh = 0
         lvw.BeginUpdate()
-        lvw.Clear()
+        lvw.Items.Clear()
         If Dinamico Then
             lvw.Columns.Clear()
             For i = 1 To rec.FieldCount - 1
@@ -258,7 +259,7 @@ Module Util02Net
         Largh = 0
         Gruppo = ""
         lvw.BeginUpdate()
-        lvw.Clear()
+        lvw.Items.Clear()
         lvw.Groups.Clear()
         lvw.ShowGroups = True
         If Dinamico Then
@@ -316,6 +317,7 @@ Module Util02Net
             Largh = CInt(g.MeasureString(lvw.Columns.Item(i).Text, lvw.Font).Width) + WidthMargin
             If lvw.Columns(i).Width < Largh Then lvw.Columns(i).Width = Largh
         Next
+        g.Dispose()
     End Sub
 
     Public Function EsportLista(ByVal lvw As ListView, ByVal prg As ProgressBar) As String
@@ -428,9 +430,10 @@ Module Util02Net
             MsgBox(ex.Message, MsgBoxStyle.Information, "Attenzione!")
         Finally
             lvw.EndUpdate()
+            g.Dispose()
             If Not IsNothing(tsslDescrizione) Then
                 tsslDescrizione.Text = ""
-                Cursor.Current = Cursors.WaitCursor
+                Cursor.Current = Cursors.Default
             End If
         End Try
 
@@ -452,9 +455,9 @@ Module Util02Net
                 Do While rec.Read()
                     If lvw.Items.Find(rec.Item(0).ToString, True).Length = 0 Then
                         If iconIndex >= 0 Then
-                            Item = lvw.Items.Add(rec.Item(0).ToString, iconIndex)
+                            Item = lvw.Items.Add(rec.Item(0).ToString, rec.Item(0).ToString, iconIndex)
                         Else
-                            Item = lvw.Items.Add(rec.Item(0).ToString)
+                            Item = lvw.Items.Add(rec.Item(0).ToString, rec.Item(0).ToString, -1)
                         End If
                         For i = 1 To rec.FieldCount - 1
                             If Not rec.IsDBNull(i) Then
@@ -468,9 +471,9 @@ Module Util02Net
             Else
                 Do While rec.Read()
                     If iconIndex >= 0 Then
-                        Item = lvw.Items.Add(rec.Item(0).ToString, iconIndex)
+                        Item = lvw.Items.Add(rec.Item(0).ToString, rec.Item(0).ToString, iconIndex)
                     Else
-                        Item = lvw.Items.Add(rec.Item(0).ToString)
+                        Item = lvw.Items.Add(rec.Item(0).ToString, rec.Item(0).ToString, -1)
                     End If
                     For i = 1 To rec.FieldCount - 1
                         If Not rec.IsDBNull(i) Then
@@ -486,6 +489,7 @@ Module Util02Net
             MsgBox(ex.Message, MsgBoxStyle.Information, "Attenzione!")
         Finally
             lvw.EndUpdate()
+            g.Dispose()
         End Try
     End Sub
 
@@ -499,7 +503,7 @@ Module Util02Net
         Largh = 0
         Cursor.Current = Cursors.WaitCursor
         lvw.BeginUpdate()
-        lvw.Clear()
+        lvw.Items.Clear()
         If Dinamico Then
             lvw.Columns.Clear()
             For i = 0 To rec.FieldCount - 1
@@ -530,6 +534,7 @@ Module Util02Net
         Loop
         ResizeColumns(lvw)
         lvw.EndUpdate()
+        g.Dispose()
         Cursor.Current = Cursors.Default
     End Sub
     Public Sub CaricaListaTag(ByVal lvw As ListView, ByVal rec As OleDbDataReader, ByVal Dinamico As Boolean, ByVal iconIndex As Integer)
@@ -544,7 +549,7 @@ Module Util02Net
         End If
         Cursor.Current = Cursors.WaitCursor
         lvw.BeginUpdate()
-        lvw.Clear()
+        lvw.Items.Clear()
         If Dinamico Then
             lvw.Columns.Clear()
             For i = 1 To rec.FieldCount - 1
@@ -575,6 +580,7 @@ Module Util02Net
         Loop
         ResizeColumns(lvw)
         lvw.EndUpdate()
+        g.Dispose()
         Cursor.Current = Cursors.Default
     End Sub
 
@@ -593,7 +599,7 @@ Module Util02Net
         Gruppo = ""
         Cursor.Current = Cursors.WaitCursor
         lvw.BeginUpdate()
-        lvw.Clear()
+        lvw.Items.Clear()
         lvw.Groups.Clear()
         lvw.ShowGroups = True
 
@@ -651,6 +657,7 @@ Module Util02Net
         Loop
         ResizeColumns(lvw)
         lvw.EndUpdate()
+        g.Dispose()
         Cursor.Current = Cursors.Default
     End Sub
 
@@ -706,7 +713,7 @@ Module Util02Net
                     lvw.Items(i).SubItems(Ncol).Text = "0"
                 End If
             Next
-            lvw.Columns(Ncol + 1).TextAlign = HorizontalAlignment.Left
+            lvw.Columns(Ncol).TextAlign = HorizontalAlignment.Left
         End If
     End Sub
 
@@ -780,7 +787,7 @@ Module Util02Net
         '  parte decimale
         Str = ""
         '  Rimozione Parte Decimale
-        Cifre = CStr((Importo * 100))
+        Cifre = CStr((Importo * 100)).PadLeft(2, "0"c)
         Dec = Right(Cifre, 2)
         'Rimozione Parte Intera
         Cifre = Left(Cifre, Len(Cifre) - 2)
@@ -1018,7 +1025,7 @@ Module Util02Net
             repo = CMD.ExecuteReader
             ExistRec = repo.HasRows
             repo.Close()
-        Catch sqlEx As SqlClient.SqlException
+        Catch sqlEx As OleDbException
             MsgBox(sqlEx.Message)
         Finally
             CMD.Dispose()

@@ -11,7 +11,7 @@ Public NotInheritable Class Win32Wrapper
     Public Const DRIVE_CDROM = 5
     Public Const DRIVE_RAMDISK = 6
 
-    Declare Function GetDriveType Lib "kernel32.dll" Alias "GetDriveType" (ByVal lpRootPathName As String) As UInt32
+    Declare Function GetDriveType Lib "kernel32.dll" Alias "GetDriveTypeA" (ByVal lpRootPathName As String) As UInt32
 
     <DllImport("kernel32.dll")>
     Private Shared Function GetVolumeInformation(lpRootPathName As String, lpVolumeNameBuffer As StringBuilder, nVolumeNameSize As Integer, ByRef lpVolumeSerialNumber As Integer, ByRef lpMaximumComponentLength As Integer, ByRef lpFileSystemFlags As Integer, lpFileSystemNameBuffer As StringBuilder, nFileSystemNameSize As Integer) As Boolean

@@ -59,7 +59,7 @@ Public Class frmRptNutri
         ' Two columns use tabella.jpg and three use tabella2.jpg, loaded from the dati folder
         ' under the startup path. IIf returns Object, hence ToString. The X/Y numbers below are
         ' pixel positions on that template image.
-        Dim nutrizione = New Bitmap(IO.File.OpenRead(Application.StartupPath + IIf(rdb2.Checked, "\dati\tabella.jpg", "\dati\tabella2.jpg").ToString))
+        Dim nutrizione = New Bitmap(New IO.MemoryStream(IO.File.ReadAllBytes(Application.StartupPath + IIf(rdb2.Checked, "\dati\tabella.jpg", "\dati\tabella2.jpg").ToString)))
         Dim gr = Graphics.FromImage(nutrizione)
         Dim drawFontLettera = New Font("Arial", 10, FontStyle.Bold)
         Dim drawFontValori = New Font("Arial", 10, FontStyle.Regular)
@@ -93,6 +93,8 @@ Public Class frmRptNutri
         End If
         ' Every click starts again from the clean template file, so earlier values are never drawn
         ' over.
+        gr.Dispose() : drawFontLettera.Dispose() : drawFontValori.Dispose() : drawPen.Dispose()
+        If pctTabella.Image IsNot Nothing Then pctTabella.Image.Dispose()
         pctTabella.Image = nutrizione
     End Sub
 

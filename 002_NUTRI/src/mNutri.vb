@@ -142,6 +142,7 @@ Module mNutri
             AfterRec = cmdToExecute.ExecuteNonQuery()
         Catch ex As OleDb.OleDbException
             MsgBox(ex.Message)
+            cmdToExecute.Dispose() : cn.Close()
             Return False
         End Try
         cmdToExecute.Dispose()
@@ -164,6 +165,7 @@ Module mNutri
             AfterRec = cmdToExecute.ExecuteNonQuery()
         Catch ex As OleDb.OleDbException
             MsgBox(ex.Message)
+            cmdToExecute.Dispose() : cn.Close()
             Return False
         End Try
         cmdToExecute.Dispose()
@@ -182,16 +184,16 @@ Module mNutri
             If ex.ErrorCode = -2147024882 Or ex.ErrorCode = -2147217904 Then '  out of memory ? Or errore inserimento NULL non consentito
                 Dim PathFileBat As String = "\"
                 ' The "tools" and "tool" folders are looked up relative to the current directory,
-                ' with "tools" checked first. The path found is then appended to
+                ' with "tools" checked first. The installer is looked for, and started, under
                 ' Application.StartupPath.
                 If IO.Directory.Exists("tools") Then
                     PathFileBat += "tools\"
-                    If IO.File.Exists(PathFileBat & "AccessDatabaseEngine.exe") Then
+                    If IO.File.Exists(Application.StartupPath & PathFileBat & "AccessDatabaseEngine.exe") Then
                         PathFileBat += "AccessDatabaseEngine.exe"
                     End If
                 ElseIf IO.Directory.Exists("tool") Then
                     PathFileBat += "tool\"
-                    If IO.File.Exists(PathFileBat & "AccessDatabaseEngine.exe") Then
+                    If IO.File.Exists(Application.StartupPath & PathFileBat & "AccessDatabaseEngine.exe") Then
                         PathFileBat += "AccessDatabaseEngine.exe"
                     End If
                 End If
@@ -230,8 +232,9 @@ Module mNutri
             End If
             comy.Dispose()
             If chiusura = True Then cn.Close()
-        Catch ex As SqlClient.SqlException
+        Catch ex As OleDb.OleDbException
             MsgBox(ex.Message, MsgBoxStyle.Information, "Errore!")
+            If chiusura = True Then cn.Close()
             Return ""
         End Try
         Return ret_val
@@ -652,7 +655,7 @@ Module mNutri
             buf += "    <td width=""12%"">"
             buf += "      <b>" & itemView.SubItems(Idx).Name & ":</b></td>"
             ' Numeric text is right-aligned and any other text stays left.
-            buf += "    " & IIf(IsNumeric(itemView.SubItems(Idx).Text), "<td width=""76""><p align=""right"">", "<td width=""76%"">") & "   " & itemView.SubItems(Idx).Text & "</td>"
+            buf += "    " & IIf(IsNumeric(itemView.SubItems(Idx).Text), "<td width=""76%""><p align=""right"">", "<td width=""76%"">") & "   " & itemView.SubItems(Idx).Text & "</td>"
             buf += "  </tr>"
         Next
 
@@ -702,7 +705,7 @@ Module mNutri
             buf += "    <td width=""12%""></td>"
             buf += "    <td width=""12%"">"
             buf += "      <b>" & itemView.SubItems(Idx).Name & ":</b></td>"
-            buf += "    " & IIf(IsNumeric(itemView.SubItems(Idx).Text), "<td width=""76""><p align=""right"">", "<td width=""76%"">") & "   " & itemView.SubItems(Idx).Text & "</td>"
+            buf += "    " & IIf(IsNumeric(itemView.SubItems(Idx).Text), "<td width=""76%""><p align=""right"">", "<td width=""76%"">") & "   " & itemView.SubItems(Idx).Text & "</td>"
             buf += "  </tr>"
         Next
 
@@ -771,8 +774,10 @@ Module mNutri
             Dim target As New Bitmap((BarCodeImg.Width + 30), (BarCodeImg.Height + 30))
             Dim g As Graphics = Graphics.FromImage(target)
 
+            Dim Carattere As New Font(FontFamily.GenericMonospace, 10)
             g.DrawImage(BarCodeImg, New Point(15, 0))
-            g.DrawString(ValueCodeBar, New Font(FontFamily.GenericMonospace, 10), Brushes.Black, 0, (BarCodeImg.Height + 5))
+            g.DrawString(ValueCodeBar, Carattere, Brushes.Black, 0, (BarCodeImg.Height + 5))
+            Carattere.Dispose() : g.Dispose()
             ' This changes only the local parameter, so the caller's image is left as it was. The
             ' new bitmap is returned instead.
             BarCodeImg = target

@@ -13,6 +13,7 @@ Module mUpdate
                 response2 = request2.GetResponse()
                 Streamer2 = New System.IO.StreamReader(response2.GetResponseStream)
                 strResults2 = Streamer2.ReadToEnd
+                Streamer2.Close() : response2.Close()
                 If Seriale <> "" Then
                     If strResults2.Contains(Seriale) = False Then
                         Dim request As HttpWebRequest
@@ -23,11 +24,12 @@ Module mUpdate
                         response = request.GetResponse()
                         Streamer = New System.IO.StreamReader(response.GetResponseStream)
                         strResults = Streamer.ReadToEnd
+                        Streamer.Close() : response.Close()
                         If strResults.Length < 20 Then
-                            If strResults > My.Application.Info.Version.ToString Then
+                            If New Version(strResults) > My.Application.Info.Version Then
                                 frmUpdate.Versione = strResults
                                 If frmUpdate.ShowDialog = Windows.Forms.DialogResult.OK Then
-                                    IO.File.Create(Application.StartupPath & "\" & Application.ProductName & ".updater")
+                                    IO.File.Create(Application.StartupPath & "\" & Application.ProductName & ".updater").Close()
                                     Application.DoEvents()
                                     Process.Start(IO.Path.Combine(Application.StartupPath, "Update.exe"))
                                     Application.DoEvents()
