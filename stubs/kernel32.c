@@ -1,7 +1,8 @@
 /*
  * STAND-IN for kernel32.dll's GetVolumeInformation and GetDriveType, which Win32Wrapper calls. Mono resolves
  * kernel32.dll inside its own process, so this library, loaded with LD_PRELOAD, gives the two entry points
- * under their ANSI names, GetVolumeInformationA and GetDriveTypeA, as kernel32 exports them, answered from this machine's file systems: statvfs/statfs and the mount table. The build makes it with gcc
+ * under their ANSI names, GetVolumeInformationA and GetDriveTypeA, as kernel32 exports them, answered from
+ * this machine's file systems: statvfs/statfs and the mount table. The build makes it with gcc
  * into bin/libkernel32.so.
  */
 #include <limits.h>
