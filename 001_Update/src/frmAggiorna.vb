@@ -87,9 +87,9 @@ Public Class frmAggiorna
 
             lblDescrizione.Show()
             lblDescrizione.Text = "Aggiornamento in corso... 10%" : prgDati.Value = 10
-            Dim ficivur As New FastZip()
+            Dim MyZip As New FastZip()
             Try
-                ficivur.ExtractZip(Application.StartupPath & My.Settings.PATHSAVE, Application.StartupPath, "")
+                MyZip.ExtractZip(Application.StartupPath & My.Settings.PATHSAVE, Application.StartupPath, "")
             Catch
                 ' the executables renamed above go back in place
                 For Each Estensione As String In {".exe", ".pdb"}
@@ -174,15 +174,15 @@ Public Class frmAggiorna
                         If "PARAMETRI" = dt.Rows(cnt)("TABLE_NAME").ToString().ToUpper Then
                             If cnd.State = ConnectionState.Closed Then cnd.Open()
                             Dim cmm As New OleDb.OleDbCommand("SELECT * FROM PARAMETRI", cn)
-                            Dim dttaddsoll As OleDb.OleDbDataReader = cmm.ExecuteReader()
-                            Do While dttaddsoll.Read
+                            Dim drParametri As OleDb.OleDbDataReader = cmm.ExecuteReader()
+                            Do While drParametri.Read
                                 Dim CMD As New OleDb.OleDbCommand("update PARAMETRI set VALORi=? where CAMPO=?", cnd)
-                                CMD.Parameters.Add("Valori", OleDb.OleDbType.WChar).Value = dttaddsoll.Item("VALORi")
-                                CMD.Parameters.Add("Campo", OleDb.OleDbType.WChar).Value = dttaddsoll.Item("campo")
+                                CMD.Parameters.Add("Valori", OleDb.OleDbType.WChar).Value = drParametri.Item("VALORi")
+                                CMD.Parameters.Add("Campo", OleDb.OleDbType.WChar).Value = drParametri.Item("campo")
                                 CMD.ExecuteNonQuery()
                                 CMD.Dispose()
                             Loop
-                            dttaddsoll.Close()
+                            drParametri.Close()
                             cmm.Dispose()
                             cnd.Close()
                         Else
