@@ -99,25 +99,25 @@ Public Class frmAggiorna
             End Try
             lblDescrizione.Text = "Aggiornamento in corso... 20%" : prgDati.Value = 20
             If File.Exists(Application.StartupPath & "\" & My.Settings.NOMEDB) Then
-                Dim ArrNomeDbFatture() As String = Directory.GetFiles(Application.StartupPath & "\dati", "*.accdb")
-                For Each NomeDbFatture As String In ArrNomeDbFatture
-                    If Not Path.GetFileName(NomeDbFatture).ToUpper = My.Settings.NOMEDBUSER.ToUpper Then
+                Dim ArrNomeDbArchivio() As String = Directory.GetFiles(Application.StartupPath & "\dati", "*.accdb")
+                For Each NomeDbArchivio As String In ArrNomeDbArchivio
+                    If Not Path.GetFileName(NomeDbArchivio).ToUpper = My.Settings.NOMEDBUSER.ToUpper Then
                         Dim NomeDbSimb As String
-                        If Not NomeDbFatture.Contains("§") Then
-                            NomeDbSimb = "§" & Path.GetFileName(NomeDbFatture)
+                        If Not NomeDbArchivio.Contains("§") Then
+                            NomeDbSimb = "§" & Path.GetFileName(NomeDbArchivio)
                             If File.Exists(Application.StartupPath & "\dati\" & NomeDbSimb) Then
                                 File.Delete(Application.StartupPath & "\dati\" & NomeDbSimb)
                                 Application.DoEvents()
                             End If
-                            My.Computer.FileSystem.RenameFile(NomeDbFatture, NomeDbSimb)
+                            My.Computer.FileSystem.RenameFile(NomeDbArchivio, NomeDbSimb)
                             Application.DoEvents()
-                            File.Copy(Application.StartupPath & "\" & My.Settings.NOMEDB, NomeDbFatture)
+                            File.Copy(Application.StartupPath & "\" & My.Settings.NOMEDB, NomeDbArchivio)
                             Application.DoEvents()
-                            If aggiornaDB(Application.StartupPath & "\dati\" & NomeDbSimb, NomeDbFatture) = False Then
-                                MsgBox("Aggiornamento archivio dati: " & vbNewLine & NomeDbFatture & vbNewLine & " non riuscito!" & vbNewLine & "Contattare l'assistenza!", MsgBoxStyle.Information, "Attenzione!")
+                            If aggiornaDB(Application.StartupPath & "\dati\" & NomeDbSimb, NomeDbArchivio) = False Then
+                                MsgBox("Aggiornamento archivio dati: " & vbNewLine & NomeDbArchivio & vbNewLine & " non riuscito!" & vbNewLine & "Contattare l'assistenza!", MsgBoxStyle.Information, "Attenzione!")
                             End If
                         End If
-                        prgDati.Value += 70 / ArrNomeDbFatture.Length
+                        prgDati.Value += 70 / ArrNomeDbArchivio.Length
                         lblDescrizione.Text = "Aggiornamento in corso... " & prgDati.Value.ToString("###,##0.00") & "%"
                     End If
                 Next

@@ -1019,12 +1019,12 @@ Module Util02Net
 
     Public Function ExistRec(ByVal Query As String, ByVal cn As OleDb.OleDbConnection) As Boolean
         Dim CMD As New OleDb.OleDbCommand(Query, cn)
-        Dim repo As OleDb.OleDbDataReader
+        Dim dr As OleDb.OleDbDataReader
         If cn.State = ConnectionState.Closed Then cn.Open()
         Try
-            repo = CMD.ExecuteReader
-            ExistRec = repo.HasRows
-            repo.Close()
+            dr = CMD.ExecuteReader
+            ExistRec = dr.HasRows
+            dr.Close()
         Catch sqlEx As OleDbException
             MsgBox(sqlEx.Message)
         Finally
