@@ -275,7 +275,7 @@ Public Class ListViewPrint : Inherits PrintDocument
             Dim blnCompleted As Boolean = False
             Dim _NextCurrentRow As Integer = 0
             Dim CountPrintedRow As Integer = 0
-            Dim X1, Y1, X2, Y1_Tmp, W, H, W0 As Single
+            Dim X1, Y1, X2, Y1_Tmp, W0 As Single
             ' Right minus Width equals Left, so X2 comes out the same as X1. For example, a left
             ' margin of 100 gives X1 = X2 = 50, and drawing starts halfway into the margin.
             X1 = e.MarginBounds.Left / 2 : Y1 = e.MarginBounds.Top / 2 : X2 = (e.MarginBounds.Right - e.MarginBounds.Width) / 2
@@ -323,7 +323,6 @@ Public Class ListViewPrint : Inherits PrintDocument
             intRows = CInt((e.MarginBounds.Height - (sngY - Y1)) / printFont.GetHeight(e.Graphics))
 
             _NextCurrentRow = _CurrentRow
-            Dim CurrentG As ListViewGroup
 
             ' An empty list prints the headings and the footer only.
             Do While blnCompleted = False AndAlso _NextCurrentRow < lvwPrint.Items.Count

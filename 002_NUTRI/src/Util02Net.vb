@@ -396,7 +396,6 @@ Module Util02Net
                 For i = 0 To rec.FieldCount - 1
                     Largh = CInt(g.MeasureString(rec.GetName(i), lvw.Font).Width) + WidthMargin
                     If rec.GetDataTypeName(i) = "DBTYPE_VARCHAR" Or rec.GetDataTypeName(i) = "DBTYPE_WVARCHAR" Or rec.GetDataTypeName(i) = "DBTYPE_WLONGVARCHAR" Then
-                        Dim rtyr As Type = rec.GetFieldType(i)
                         lvw.Columns.Add(rec.GetName(i), Largh, HorizontalAlignment.Left)
                     Else
                         lvw.Columns.Add(rec.GetName(i), Largh, HorizontalAlignment.Right)
