@@ -330,17 +330,17 @@ Public Class ListViewPrint : Inherits PrintDocument
                 If lvwPrint.ShowGroups AndAlso lvwPrint.Items(_NextCurrentRow).Group IsNot Nothing Then
                     ' Groups are told apart by Name, not by Header. An item with no group is printed
                     ' with no heading of its own.
-                    If CType(CType(lvwPrint.Items.Item(_NextCurrentRow), System.Windows.Forms.ListViewItem).Group, System.Windows.Forms.ListViewGroup).Name <> _LastGroup Then
+                    If lvwPrint.Items(_NextCurrentRow).Group.Name <> _LastGroup Then
                         ' A group heading takes three lines. If they do not fit, the page ends
                         ' before this row, and _LastGroup is left unchanged so the heading is
                         ' printed again at the top of the next page.
                         If sngY + (printFont.GetHeight(e.Graphics) * 3) < Y1_Tmp Then
                             'Print Group Separator
-                            _LastGroup = CType(CType(lvwPrint.Items.Item(_NextCurrentRow), System.Windows.Forms.ListViewItem).Group, System.Windows.Forms.ListViewGroup).Name
+                            _LastGroup = lvwPrint.Items(_NextCurrentRow).Group.Name
 
                             sngY += printFont.GetHeight(e.Graphics)
                             printFont = New Font("Arial", 8, FontStyle.Bold)
-                            e.Graphics.DrawString(CType(CType(lvwPrint.Items.Item(_NextCurrentRow), System.Windows.Forms.ListViewItem).Group, System.Windows.Forms.ListViewGroup).Header, printFont, Brushes.Black, intLineX, sngY, New StringFormat())
+                            e.Graphics.DrawString(lvwPrint.Items(_NextCurrentRow).Group.Header, printFont, Brushes.Black, intLineX, sngY, New StringFormat())
                             sngY += printFont.GetHeight(e.Graphics)
                             e.Graphics.DrawLine(Pens.Blue, intLineX, sngY, intLineX + 300, sngY)
                             sngY += printFont.GetHeight(e.Graphics)

@@ -144,7 +144,6 @@ Module Util02Net
                 TotImpLista += CDec(lvw.Items(i).SubItems(Colonna).Text)
             End If
         Next
-        TotImpLista = CDec(TotImpLista)
     End Function
     Public Function TotImpLista2(ByVal Colonna As Integer, ByVal lvw As ListView) As Decimal
         Dim i As Integer
@@ -154,7 +153,6 @@ Module Util02Net
                 TotImpLista2 += CDec(lvw.Items(i).SubItems(Colonna).Text)
             End If
         Next
-        TotImpLista2 = CDec(TotImpLista2)
     End Function
     Public Sub CaricaListaold(ByVal lvw As ListView, ByVal rec As OleDbDataReader, ByVal Dinamico As Boolean, ByVal iconIndex As Integer)
         ' ATTENZIONE PER FUNZIONARE NELLA ENUMERAZIONE DEI CAMPI DEL RECORSET DEVE PRESERENTARE IL PRIMO E IL SECONDO CAMPO COME DATI DA MANIPOLARE

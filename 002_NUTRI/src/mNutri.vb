@@ -727,7 +727,7 @@ Module mNutri
         If rdr IsNot Nothing Then
             For Idx As Integer = 0 To rdr.FieldCount - 1
                 ' The header cells are the column names or aliases of queryDett, in query order.
-                buf += "<td><b>" & rdr.GetName(Idx).ToString & "</b></td>"
+                buf += "<td><b>" & rdr.GetName(Idx) & "</b></td>"
             Next
         End If
         buf += "</tr>"
@@ -789,7 +789,7 @@ Module mNutri
                 ' ".png" keep the name as it is, because appending Nothing adds nothing. Any other
                 ' ending gets ".jpg", so "code" becomes "code.jpg" and "CODE.PNG" becomes
                 ' "CODE.PNG.jpg".
-                Dim estensione As String = FileName.Substring(FileName.Length - 4, 4).ToString
+                Dim estensione As String = FileName.Substring(FileName.Length - 4, 4)
                 Select Case estensione
                     Case ".jpg"
 
