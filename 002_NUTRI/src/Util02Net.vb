@@ -454,7 +454,7 @@ Module Util02Net
                         If iconIndex >= 0 Then
                             Item = lvw.Items.Add(rec.Item(0).ToString, rec.Item(0).ToString, iconIndex)
                         Else
-                            Item = lvw.Items.Add(rec.Item(0).ToString, rec.Item(0).ToString, -1)
+                            Item = lvw.Items.Add(rec.Item(0).ToString, rec.Item(0).ToString, NO_ICO)
                         End If
                         For i = 1 To rec.FieldCount - 1
                             If Not rec.IsDBNull(i) Then
@@ -470,7 +470,7 @@ Module Util02Net
                     If iconIndex >= 0 Then
                         Item = lvw.Items.Add(rec.Item(0).ToString, rec.Item(0).ToString, iconIndex)
                     Else
-                        Item = lvw.Items.Add(rec.Item(0).ToString, rec.Item(0).ToString, -1)
+                        Item = lvw.Items.Add(rec.Item(0).ToString, rec.Item(0).ToString, NO_ICO)
                     End If
                     For i = 1 To rec.FieldCount - 1
                         If Not rec.IsDBNull(i) Then
@@ -726,7 +726,7 @@ Module Util02Net
                 If Len(lvw.Items(i).SubItems(Ncol).Text) > 0 Then
                     lvw.Items(i).SubItems(Ncol).Text = Format(CDbl(lvw.Items(i).SubItems(Ncol).Text), giEuro(2))
                 Else
-                    lvw.Items(i).SubItems(Ncol).Text = "0,00"
+                    lvw.Items(i).SubItems(Ncol).Text = giImportoBlank
                 End If
             Next
             lvw.Columns(Ncol).TextAlign = HorizontalAlignment.Right

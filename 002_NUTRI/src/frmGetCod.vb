@@ -38,9 +38,9 @@ Public Class frmGetCod
         If CN.State = ConnectionState.Closed Then CN.Open()
         Dim rdr As OleDb.OleDbDataReader = comy.ExecuteReader()
         If CampoGruppo <> "" Then
-            Util02Net.CaricaLista(lvwDati, rdr, True, -1, CampoGruppo)
+            Util02Net.CaricaLista(lvwDati, rdr, True, Util02Net.NO_ICO, CampoGruppo)
         Else
-            Util02Net.CaricaLista(lvwDati, rdr, True, -1)
+            Util02Net.CaricaLista(lvwDati, rdr, True, Util02Net.NO_ICO)
         End If
         rdr.Close()
         comy.Dispose()
