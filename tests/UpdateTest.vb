@@ -1,5 +1,5 @@
 ''' <summary>
-''' Update (001_Update): its start guard and its TreoSettings.
+''' Update: its start guard and its TreoSettings.
 ''' </summary>
 Public Class UpdateTest
 

@@ -9,7 +9,7 @@ RADICE=$(cd "$SITO/../.." && pwd)
 PACCO=$(mktemp -d)
 cp "$RADICE/bin/NUTRI.exe" "$RADICE/bin/NUTRI.exe.config" "$RADICE/bin/NUTRI.pdb" "$PACCO/"
 cp -r "$RADICE/bin/vari" "$RADICE/bin/tools" "$PACCO/"
-sqlite3 "$PACCO/NUTRI.accdb" < "$RADICE/002_NUTRI/src/dati/NUTRI.sql"
+sqlite3 "$PACCO/NUTRI.accdb" < "$RADICE/NUTRI/src/dati/NUTRI.sql"
 rm -f "$SITO/NUTRI.zip"
 (cd "$PACCO" && python3 -m zipfile -c "$SITO/NUTRI.zip" *)
 rm -rf "$PACCO"
